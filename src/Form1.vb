@@ -1,0 +1,431 @@
+Public Class Form1
+
+
+    Private ShowUsers As Boolean = True
+
+    Dim programinfo As String = "Written by J.Sample - www.sample-site.example - Version 1.5"
+
+    ''' <summary>
+    ''' Every column is an untyped string column.
+    ''' </summary>
+    Public Function getEventLogStructure() As DataTable
+
+        Dim dt As New DataTable
+
+        dt.Columns.Add(New DataColumn("Category"))
+        dt.Columns.Add(New DataColumn("ComputerName"))
+        dt.Columns.Add(New DataColumn("EventCode"))
+        dt.Columns.Add(New DataColumn("Message"))
+        dt.Columns.Add(New DataColumn("TimeWritten"))
+        dt.Columns.Add(New DataColumn("Type"))
+        dt.Columns.Add(New DataColumn("Data"))
+
+        Return dt
+
+    End Function
+
+
+    Public Sub addEventLog(ByRef dt As DataTable, ByVal Category As String, ByVal ComputerName As String, ByVal EventCode As String, ByVal Message As String, ByVal TimeWritten As String, ByVal Type As String, ByVal Data As String)
+
+        Dim dr As DataRow
+        Dim d As DateTime
+
+        dr = dt.NewRow()
+        dr("Category") = Category
+        dr("ComputerName") = ComputerName
+        dr("EventCode") = EventCode
+        dr("Message") = Message
+
+        ' Same positional parse of the CIM datetime as in Button1_Click. The result is stored as a
+        ' current-culture short date and time string.
+        d = New Date(Int(Mid(TimeWritten, 1, 4)), Int(Mid(TimeWritten, 5, 2)), Int(Mid(TimeWritten, 7, 2)), Int(Mid(TimeWritten, 9, 2)), Int(Mid(TimeWritten, 11, 2)), Int(Mid(TimeWritten, 13, 2)))
+
+        dr("TimeWritten") = d.ToShortDateString & " " & d.ToShortTimeString
+
+        dr("Type") = Type
+
+
+        dr("Data") = Data
+
+        dt.Rows.Add(dr)
+
+    End Sub
+
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+
+
+        Button1.Enabled = False
+        Cursor.Current = Cursors.WaitCursor
+
+        Dim wmidt As DataTable
+        Dim i As Integer
+        ' Items are stored from index 1 up to 25000 across all hosts. A further matching event
+        ' throws IndexOutOfRangeException.
+        Dim newitem(25000) As Janus.Windows.TimeLine.TimeLineItem
+
+        Dim hosts As List(Of String) = New List(Of String)
+
+        TimeLine1.Items.Clear()
+
+        wmidt = getEventLogStructure()
+
+        Dim firsttime As Integer = 1 'start counting at 1
+
+        hosts.Add(rServer.Text)
+
+        Dim sourcename As String
+
+
+        ' The radio click handlers keep exactly one of the two options checked.
+        If RadioButton1.Checked Then sourcename = "VMware VDM"
+        If RadioButton2.Checked Then sourcename = "VMware View"
+
+
+        For i = 0 To hosts.Count - 1
+            Dim daten As String = ""
+            Dim daten2 As String = ""
+            daten = Format(StartDate.Value, "yyyyMMdd")
+            ' The upper bound is the day after EndDate, so events written on the end date itself
+            ' fall inside the range.
+            daten2 = Format(EndDate.Value.AddDays(1), "yyyyMMdd")
+            info.Items.Add("Searching from " & daten & " - " & daten2)
+
+            Dim objConn As System.Management.ConnectionOptions = New System.Management.ConnectionOptions
+
+            objConn.Username = rUsername.Text
+            objConn.Password = rPassword.Text
+            Dim canconnect As Boolean = True
+
+            ' Win32_NTLogEvent lives in root\cimv2 on the remote host.
+            Dim objScope As System.Management.ManagementScope = New System.Management.ManagementScope("\\" & hosts(i) & "\root\cimv2", objConn)
+
+            ' On connect failure the controls are restored here, and the query block below is
+            ' skipped.
+            Try
+                objScope.Connect()
+            Catch
+                info.Items.Add("ERROR: Can not connect, check IP/Username/Password")
+                canconnect = False
+                Button1.Enabled = True
+                Cursor.Current = Cursors.Arrow
+            End Try
+            ' All work runs on the UI thread, so the form only repaints when these Update calls
+            ' force it.
+            Me.Update()
+
+            If canconnect = True Then
+
+                ' The message filters must keep matching the phrases parsed below, or the Mid
+                ' lengths go negative.
+                Dim objQuery As System.Management.ObjectQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & daten & "' and TimeWritten <= '" & daten2 & "' and (Message like '%disconnected from machine%' or Message like '%logged off from machine%') ")
+
+                Dim objSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher(objScope, objQuery)
+
+                Dim obj As System.Management.ManagementObject
+
+                info.Items.Add("Getting info")
+                info.Update()
+                Me.Update()
+                For Each obj In objSearcher.Get()
+
+                    Dim Systemname As String
+                    Dim ItemStartDate As Date
+                    Dim Logintext As String
+
+
+                    Systemname = Convert.ToString(obj("TimeWritten"))
+
+                    Logintext = ""
+                    Dim eventtext As String = obj("Message")
+                    ' TimeWritten is a CIM datetime string read by position. For example,
+                    ' "20090722143005.000000+120" gives 22 July 2009 14:30:05. Mid is 1-based, and
+                    ' the offset after the seconds is ignored.
+                    ItemStartDate = New Date(Int(Mid(Systemname, 1, 4)), Int(Mid(Systemname, 5, 2)), Int(Mid(Systemname, 7, 2)), Int(Mid(Systemname, 9, 2)), Int(Mid(Systemname, 11, 2)), Int(Mid(Systemname, 13, 2)))
+
+                    newitem(firsttime) = New Janus.Windows.TimeLine.TimeLineItem
+
+                    Dim start1, start2, start3, start4, start5 As Integer
+
+
+                    start1 = InStr(eventtext, "from machine")
+
+                    start5 = InStr(eventtext, "for desktop")
+                    ' Takes the text between "from machine " and " for desktop". For example, with
+                    ' "from machine" at position 40 and "for desktop" at 58, it reads 4 characters
+                    ' from 53. If "for desktop" is absent, the length goes negative and Mid
+                    ' throws.
+                    Logintext = Mid(eventtext, start1 + 13, start5 - (start1 + 14))
+
+                    start2 = InStr(eventtext, "disconnected")
+                    ' The query only returns disconnect or log-off messages, so the branch below
+                    ' means log-off. The colours match Legend1 and legend2.
+                    If start2 > 0 Then newitem(firsttime).ItemBarFomatStyle.BackColor = Color.LightBlue
+
+
+                    If start2 = 0 Then
+                        start2 = InStr(eventtext, "logged off")
+                        newitem(firsttime).ItemBarFomatStyle.BackColor = Color.Blue
+                    End If
+
+                    ' Skips "connected for " to the first digit. start4 is the space before
+                    ' "mins". For example, with "connected for" at 100 and "mins" at 117, it reads
+                    ' 2 characters from 114, such as "45".
+                    start3 = InStr(eventtext, "connected for") + 14
+                    start4 = InStr(eventtext, "mins") - 1 'assume less then 60 mins
+
+                    start5 = start4 + 4
+
+                    Dim start6 As Integer = InStr(eventtext, "secs") - 1
+                    ' The event time becomes the session end, and the start is that time minus the
+                    ' minutes in the message. Hours and seconds are not read.
+                    newitem(firsttime).EndTime = ItemStartDate
+                    newitem(firsttime).StartTime = ItemStartDate.AddMinutes(0 - Int(Mid(eventtext, start3, start4 - start3)))
+                    newitem(firsttime).Text = Logintext
+
+                    TimeLine1.Items.Add(newitem(firsttime))
+
+                    If ShowUsers = True Then
+                        ' Reads from character 5 up to two characters before the "disconnected" or
+                        ' "logged off" keyword found above. This value becomes the row group on
+                        ' the timeline.
+                        newitem(firsttime).SetValue("UserID", Mid(eventtext, 5, start2 - 6))
+                    Else
+                        newitem(firsttime).SetValue("UserID", "Desktops")
+                    End If
+
+                    newitem(firsttime).ToolTipText = "[" & Logintext & "] " & newitem(firsttime).StartTime.ToShortTimeString & " - " & newitem(firsttime).EndTime.ToShortTimeString
+
+
+                    firsttime = firsttime + 1
+
+
+                Next
+
+                ' Get the login failures...
+
+                Dim tfailures As Integer = 0
+
+                objQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & daten & "' and TimeWritten <= '" & daten2 & "' and (Message like '%has failed to authenticate%') ")
+
+                objSearcher = New System.Management.ManagementObjectSearcher(objScope, objQuery)
+
+                info.Items.Add("Checking for login failures")
+                info.Update()
+                Me.Update()
+                For Each obj In objSearcher.Get()
+
+                    Dim Systemname As String
+                    Dim ItemStartDate As Date
+                    Dim Logintext As String
+
+
+                    Systemname = Convert.ToString(obj("TimeWritten"))
+
+                    Logintext = ""
+                    Dim eventtext As String = obj("Message")
+                    ItemStartDate = New Date(Int(Mid(Systemname, 1, 4)), Int(Mid(Systemname, 5, 2)), Int(Mid(Systemname, 7, 2)), Int(Mid(Systemname, 9, 2)), Int(Mid(Systemname, 11, 2)), Int(Mid(Systemname, 13, 2)))
+
+                    Dim equal_sign, equal_sign2 As Integer
+
+                    equal_sign = InStr(eventtext, "has failed")
+                    ' ") User" is 6 characters, so the name starts right after it and runs up to
+                    ' "has failed". Any space before "has failed" is kept in the name.
+                    equal_sign2 = InStr(eventtext, ") User") + 6
+
+                    Logintext = Mid(eventtext, equal_sign2, equal_sign - equal_sign2)
+
+                    ' Rows are added on every run, and nothing in this method clears the grid.
+                    LoginFailures.DataGridView1.Rows.Add(ItemStartDate, Logintext)
+                    tfailures = tfailures + 1
+                Next
+
+                ' The button is only enabled when failures were found. Otherwise it keeps its
+                ' previous state.
+                If tfailures > 0 Then
+                    bt_failures.Text = "Show login failures (" & tfailures.ToString & ")"
+                    bt_failures.Enabled = True
+                End If
+                info.Items.Add("Done Getting info")
+            End If
+        Next
+
+        Cursor.Current = Cursors.Arrow
+        Button1.Enabled = True
+
+
+        ' Export stays disabled until the timeline holds at least one session.
+        If TimeLine1.Items.Count > 0 Then ExportToolStripMenuItem.Enabled = True
+
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+
+        rServer.Text = ""
+        rUsername.Text = ""
+        rPassword.Text = ""
+
+        ExportToolStripMenuItem.Enabled = False
+
+        StartDate.Value = Now.AddDays(-7)
+        EndDate.Value = Now
+
+        Dim t_field1 As Janus.Windows.TimeLine.TimeLineField
+
+        t_field1 = New Janus.Windows.TimeLine.TimeLineField("UserID")
+
+
+        TimeLine1.Fields.Add(t_field1)
+        Dim g As Janus.Windows.TimeLine.TimeLineGroup
+
+        g = New Janus.Windows.TimeLine.TimeLineGroup(t_field1)
+        TimeLine1.Groups.Add(g)
+
+
+        TimeLine1.BottomTier.Interval = Janus.Windows.TimeLine.TimeLineInterval.Hours
+        TimeLine1.GridLines = Janus.Windows.TimeLine.GridLines.Blanked
+
+        ' TrackBar1 ranges from 1 to 6 and sets the hours per bottom-tier cell.
+        TimeLine1.BottomTier.Count = TrackBar1.Value
+
+        TimeLine1.AllowEdit = False
+        TimeLine1.AllowItemDrag = Janus.Windows.TimeLine.AllowItemDrag.Never
+        TimeLine1.AllowDrop = False
+
+        Legend1.BackColor = Color.LightBlue
+
+        legend2.BackColor = Color.Blue
+        legend2.ForeColor = Color.White
+        RadioButton1.Checked = False
+        RadioButton2.Checked = True
+        TimeLine1.HighlightCurrentTime = True
+        TimeLine1.MiddleTier.Interval = 3
+
+        TimeLine1.FirstDate = Now.AddHours(-12)
+        VersionInfo.Text = programinfo
+
+        VersionInfo.TextAlign = ContentAlignment.MiddleLeft
+
+        ' When ShowUsers is False, every item goes under the single "Desktops" group and the
+        ' header column is hidden.
+        If ShowUsers = True Then
+            TimeLine1.ShowLastGroupAsRowHeader = True
+            TimeLine1.RowHeaderWidth = 120
+            TrackBar2.Value = 120
+        Else
+            TimeLine1.ShowLastGroupAsRowHeader = False
+            TimeLine1.RowHeaderWidth = 0
+            TrackBar2.Visible = False
+            Label7.Visible = False
+            Button3.Text = "Collapse Desktops"
+            Button4.Text = "Expand Desktops"
+        End If
+
+        TrackBar2.Value = 120
+
+        bt_failures.Enabled = False
+    End Sub
+
+    Private Sub TrackBar1_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar1.Scroll
+
+    End Sub
+
+    Private Sub TrackBar1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar1.ValueChanged
+        TimeLine1.BottomTier.Count = TrackBar1.Value
+    End Sub
+
+    Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label2.Click
+
+    End Sub
+
+    Private Sub Label4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label4.Click
+
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        TimeLine1.FirstDate = Now.AddHours(-12)
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        TimeLine1.CollapseGroups()
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        TimeLine1.ExpandGroups()
+    End Sub
+
+    Private Sub RadioButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.Click
+        RadioButton1.Checked = False
+        RadioButton2.Checked = True
+    End Sub
+
+    Private Sub RadioButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.Click
+        RadioButton2.Checked = False
+        RadioButton1.Checked = True
+    End Sub
+
+    Private Sub TrackBar2_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBar2.ValueChanged
+        TimeLine1.RowHeaderWidth = TrackBar2.Value
+    End Sub
+
+    Private Sub bt_failures_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt_failures.Click
+        LoginFailures.Visible = True
+    End Sub
+
+    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+
+    End Sub
+
+    Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+        Dim loc As Point
+
+        loc = New Point()
+
+        ' Keeps the legend and version labels 40 pixels above the bottom edge.
+        loc.Y = Me.Height - 40
+        loc.X = Me.Width - 330
+        VersionInfo.Location = loc
+
+        loc.X = 10
+        Legend1.Location = loc
+
+        loc.X = 216
+        legend2.Location = loc
+
+
+        ' The timeline starts at Y=230, so 290 leaves room below for the labels. At the minimum
+        ' form size of 755x762 the timeline is 720x472.
+        TimeLine1.Width = Me.Width - 35
+        TimeLine1.Height = Me.Height - 290
+    End Sub
+
+    Private Sub ExportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportToolStripMenuItem.Click
+        Dim srfil As IO.StreamWriter
+        Dim saveFileDialog1 As New SaveFileDialog()
+
+
+        ' CreateText overwrites an existing file of the chosen name.
+        saveFileDialog1.CreatePrompt = True
+        saveFileDialog1.FileName = "vaudit_export.csv"
+        saveFileDialog1.Filter = "All files (*.*)|*.*"
+
+        If (saveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
+
+
+            Dim timeItem As New Janus.Windows.TimeLine.TimeLineItem
+
+            srfil = IO.File.CreateText(saveFileDialog1.FileName)
+            srfil.WriteLine("UserName,DesktopName,StartDate,StartTime,EndDate,EndTime,DurationInMinutes")
+            For i As Integer = 0 To TimeLine1.Items.Count - 1
+                timeItem = TimeLine1.Items(i)
+                ' Fields are written without quoting, so a comma inside a user or desktop name
+                ' adds a column. Dates and times use current-culture short formats.
+                srfil.WriteLine(timeItem.GetValue("UserID") + "," + timeItem.Text + "," + timeItem.StartTime.ToShortDateString + "," + timeItem.StartTime.ToShortTimeString + "," + timeItem.EndTime.ToShortDateString + "," + timeItem.EndTime.ToShortTimeString + "," + timeItem.Duration.TotalMinutes.ToString)
+
+
+            Next
+            srfil.Close()
+        End If
+    End Sub
+End Class

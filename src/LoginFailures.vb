@@ -1,0 +1,3 @@
+Public Class LoginFailures
+
+End Class

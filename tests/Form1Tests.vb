@@ -1,5 +1,3 @@
-Imports Janus.Windows.TimeLine
-
 ''' <summary>
 ''' Drives Form1 as a user does, against the WMI stand-in with a host file written per test.
 ''' </summary>

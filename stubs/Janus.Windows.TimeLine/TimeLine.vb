@@ -138,6 +138,7 @@ Public Class TimeLine
     Private scrollOrigin As Date
     Private ReadOnly scroll As New HScrollBar With {.Dock = DockStyle.Bottom}
     Private ReadOnly tip As New ToolTip
+    Private shownTip As String
     Private ReadOnly bars As New List(Of KeyValuePair(Of RectangleF, TimeLineItem))
 
     Public ReadOnly Property Items As TimeLineItemCollection
@@ -243,7 +244,7 @@ Public Class TimeLine
                     End Using
                     g.DrawRectangle(Pens.DimGray, bar.X, bar.Y, bar.Width, bar.Height)
                     Dim dark As Boolean = back.R * 299 + back.G * 587 + back.B * 114 < 128000
-                    g.DrawString(item.Text, Font, If(dark, Brushes.White, Brushes.Black), bar)
+                    g.DrawString(item.Text, Font, If(dark, Brushes.White, Brushes.Black), bar, New StringFormat(StringFormatFlags.NoWrap))
                     bars.Add(New KeyValuePair(Of RectangleF, TimeLineItem)(bar, item))
                 Next
             End If
@@ -289,6 +290,14 @@ Public Class TimeLine
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         MyBase.OnMouseMove(e)
         Dim text As String = bars.Where(Function(bar) bar.Key.Contains(e.Location)).Select(Function(bar) bar.Value.ToolTipText).LastOrDefault()
-        If tip.GetToolTip(Me) <> text Then tip.SetToolTip(Me, text)
+        If text = shownTip Then Return
+        shownTip = text
+        If text Is Nothing Then tip.Hide(Me) Else tip.Show(text, Me, e.X, e.Y + 20)
+    End Sub
+
+    Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
+        MyBase.OnMouseLeave(e)
+        shownTip = Nothing
+        tip.Hide(Me)
     End Sub
 End Class

@@ -131,6 +131,7 @@ Public Class TimeLine
     Implements ComponentModel.ISupportInitialize
 
     Private Const CellWidth As Integer = 40
+    Private Shared ReadOnly OneLine As New StringFormat(StringFormatFlags.NoWrap)
 
     Private firstDateValue As Date = Date.Today
     Private rowHeaderWidthValue As Integer = 120
@@ -244,7 +245,7 @@ Public Class TimeLine
                     End Using
                     g.DrawRectangle(Pens.DimGray, bar.X, bar.Y, bar.Width, bar.Height)
                     Dim dark As Boolean = back.R * 299 + back.G * 587 + back.B * 114 < 128000
-                    g.DrawString(item.Text, Font, If(dark, Brushes.White, Brushes.Black), bar, New StringFormat(StringFormatFlags.NoWrap))
+                    g.DrawString(item.Text, Font, If(dark, Brushes.White, Brushes.Black), bar, OneLine)
                     bars.Add(New KeyValuePair(Of RectangleF, TimeLineItem)(bar, item))
                 Next
             End If

@@ -67,6 +67,9 @@ Public Class Form1
         Dim hosts As List(Of String) = New List(Of String)
 
         TimeLine1.Items.Clear()
+        LoginFailures.DataGridView1.Rows.Clear()
+        bt_failures.Text = "Show Login Failures"
+        bt_failures.Enabled = False
 
         wmidt = getEventLogStructure()
 
@@ -168,19 +171,23 @@ Public Class Form1
                         newitem(firsttime).ItemBarFomatStyle.BackColor = Color.Blue
                     End If
 
-                    ' Skips "connected for " to the first digit. start4 is the space before
-                    ' "mins". For example, with "connected for" at 100 and "mins" at 117, it reads
-                    ' 2 characters from 114, such as "45".
+                    ' Skips "connected for " to the first digit. start4 and start5 are the spaces
+                    ' before "mins" and "hours", 0 where the message has no such part. For example,
+                    ' "connected for 2 hours 15 mins 3 secs" gives 135 minutes, "connected for
+                    ' 40 secs" gives 0.
                     start3 = InStr(eventtext, "connected for") + 14
-                    start4 = InStr(eventtext, "mins") - 1 'assume less then 60 mins
+                    start4 = InStr(start3, eventtext, " min")
 
-                    start5 = start4 + 4
+                    start5 = InStr(start3, eventtext, " hour")
 
                     Dim start6 As Integer = InStr(eventtext, "secs") - 1
+                    Dim minutes As Integer = 0
+                    If start4 > 0 Then minutes = Val(Mid(eventtext, InStrRev(eventtext, " ", start4 - 1) + 1))
+                    If start5 > 0 Then minutes = minutes + 60 * Val(Mid(eventtext, InStrRev(eventtext, " ", start5 - 1) + 1))
                     ' The event time becomes the session end, and the start is that time minus the
-                    ' minutes in the message. Hours and seconds are not read.
+                    ' hours and minutes in the message. Seconds are not read.
                     newitem(firsttime).EndTime = ItemStartDate
-                    newitem(firsttime).StartTime = ItemStartDate.AddMinutes(0 - Int(Mid(eventtext, start3, start4 - start3)))
+                    newitem(firsttime).StartTime = ItemStartDate.AddMinutes(0 - minutes)
                     newitem(firsttime).Text = Logintext
 
                     TimeLine1.Items.Add(newitem(firsttime))
@@ -235,13 +242,13 @@ Public Class Form1
 
                     Logintext = Mid(eventtext, equal_sign2, equal_sign - equal_sign2)
 
-                    ' Rows are added on every run, and nothing in this method clears the grid.
+                    ' The grid was cleared at the start of this run.
                     LoginFailures.DataGridView1.Rows.Add(ItemStartDate, Logintext)
                     tfailures = tfailures + 1
                 Next
 
-                ' The button is only enabled when failures were found. Otherwise it keeps its
-                ' previous state.
+                ' The button, reset at the start of this run, is only enabled when failures
+                ' were found.
                 If tfailures > 0 Then
                     bt_failures.Text = "Show login failures (" & tfailures.ToString & ")"
                     bt_failures.Enabled = True

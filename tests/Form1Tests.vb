@@ -109,10 +109,14 @@ Public Class Form1Tests
         WriteHost(Session("VMware View", "20091207100000", "DOMAIN\jdoe", "disconnected", "desk-01", 45),
                   Session("VMware View", "20091208120000", "DOMAIN\asmith", "logged off", "desk-02", 30),
                   Session("VMware VDM", "20091207110000", "DOMAIN\jdoe", "logged off", "desk-03", 5),
-                  Session("VMware View", "20091130110000", "DOMAIN\jdoe", "logged off", "desk-04", 5))
+                  Session("VMware View", "20091130110000", "DOMAIN\jdoe", "logged off", "desk-04", 5),
+                  {"VMware View", "20091208150000.000000+060", "User DOMAIN\bkim logged off from machine desk-05 for desktop Pool; connected for 2 hours 15 mins 3 secs"},
+                  {"VMware View", "20091208160000.000000+060", "User DOMAIN\bkim disconnected from machine desk-06 for desktop Pool; connected for 40 secs"})
         GetInformation("secret")
 
-        Assert.Equal(2, form.TimeLine1.Items.Count)
+        Assert.Equal(4, form.TimeLine1.Items.Count)
+        Assert.Equal(135, form.TimeLine1.Items(2).Duration.TotalMinutes)
+        Assert.Equal(0, form.TimeLine1.Items(3).Duration.TotalMinutes)
         Dim disconnect As TimeLineItem = form.TimeLine1.Items(0)
         Assert.Equal(" DOMAIN\jdoe", disconnect.GetValue("UserID"))
         Assert.Equal("desk-01", disconnect.Text)

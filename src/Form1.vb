@@ -58,7 +58,6 @@ Public Class Form1
         Button1.Enabled = False
         Cursor.Current = Cursors.WaitCursor
 
-        Dim wmidt As DataTable
         Dim i As Integer
         ' Items are stored from index 1 up to 25000 across all hosts. A further matching event
         ' throws IndexOutOfRangeException.
@@ -70,8 +69,6 @@ Public Class Form1
         LoginFailures.DataGridView1.Rows.Clear()
         bt_failures.Text = "Show Login Failures"
         bt_failures.Enabled = False
-
-        wmidt = getEventLogStructure()
 
         Dim firsttime As Integer = 1 'start counting at 1
 
@@ -180,7 +177,6 @@ Public Class Form1
 
                     start5 = InStr(start3, eventtext, " hour")
 
-                    Dim start6 As Integer = InStr(eventtext, "secs") - 1
                     Dim minutes As Integer = 0
                     If start4 > 0 Then minutes = Val(Mid(eventtext, InStrRev(eventtext, " ", start4 - 1) + 1))
                     If start5 > 0 Then minutes = minutes + 60 * Val(Mid(eventtext, InStrRev(eventtext, " ", start5 - 1) + 1))
@@ -420,7 +416,7 @@ Public Class Form1
         If (saveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
 
 
-            Dim timeItem As New Janus.Windows.TimeLine.TimeLineItem
+            Dim timeItem As Janus.Windows.TimeLine.TimeLineItem
 
             srfil = IO.File.CreateText(saveFileDialog1.FileName)
             srfil.WriteLine("UserName,DesktopName,StartDate,StartTime,EndDate,EndTime,DurationInMinutes")

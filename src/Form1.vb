@@ -70,7 +70,7 @@ Public Class Form1
         bt_failures.Text = "Show Login Failures"
         bt_failures.Enabled = False
 
-        Dim firsttime As Integer = 1 'start counting at 1
+        Dim itemnumber As Integer = 1 'start counting at 1
 
         hosts.Add(rServer.Text)
 
@@ -83,13 +83,13 @@ Public Class Form1
 
 
         For i = 0 To hosts.Count - 1
-            Dim daten As String = ""
-            Dim daten2 As String = ""
-            daten = Format(StartDate.Value, "yyyyMMdd")
+            Dim fromdate As String = ""
+            Dim todate As String = ""
+            fromdate = Format(StartDate.Value, "yyyyMMdd")
             ' The upper bound is the day after EndDate, so events written on the end date itself
             ' fall inside the range.
-            daten2 = Format(EndDate.Value.AddDays(1), "yyyyMMdd")
-            info.Items.Add("Searching from " & daten & " - " & daten2)
+            todate = Format(EndDate.Value.AddDays(1), "yyyyMMdd")
+            info.Items.Add("Searching from " & fromdate & " - " & todate)
 
             Dim objConn As System.Management.ConnectionOptions = New System.Management.ConnectionOptions
 
@@ -118,7 +118,7 @@ Public Class Form1
 
                 ' The message filters must keep matching the phrases parsed below, or the Mid
                 ' lengths go negative.
-                Dim objQuery As System.Management.ObjectQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & daten & "' and TimeWritten <= '" & daten2 & "' and (Message like '%disconnected from machine%' or Message like '%logged off from machine%') ")
+                Dim objQuery As System.Management.ObjectQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & fromdate & "' and TimeWritten <= '" & todate & "' and (Message like '%disconnected from machine%' or Message like '%logged off from machine%') ")
 
                 Dim objSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher(objScope, objQuery)
 
@@ -129,78 +129,78 @@ Public Class Form1
                 Me.Update()
                 For Each obj In objSearcher.Get()
 
-                    Dim Systemname As String
-                    Dim ItemStartDate As Date
-                    Dim Logintext As String
+                    Dim timewritten As String
+                    Dim eventtime As Date
+                    Dim desktopname As String
 
 
-                    Systemname = Convert.ToString(obj("TimeWritten"))
+                    timewritten = Convert.ToString(obj("TimeWritten"))
 
-                    Logintext = ""
+                    desktopname = ""
                     Dim eventtext As String = obj("Message")
                     ' TimeWritten is a CIM datetime string read by position. For example,
                     ' "20090722143005.000000+120" gives 22 July 2009 14:30:05. Mid is 1-based, and
                     ' the offset after the seconds is ignored.
-                    ItemStartDate = New Date(Int(Mid(Systemname, 1, 4)), Int(Mid(Systemname, 5, 2)), Int(Mid(Systemname, 7, 2)), Int(Mid(Systemname, 9, 2)), Int(Mid(Systemname, 11, 2)), Int(Mid(Systemname, 13, 2)))
+                    eventtime = New Date(Int(Mid(timewritten, 1, 4)), Int(Mid(timewritten, 5, 2)), Int(Mid(timewritten, 7, 2)), Int(Mid(timewritten, 9, 2)), Int(Mid(timewritten, 11, 2)), Int(Mid(timewritten, 13, 2)))
 
-                    newitem(firsttime) = New Janus.Windows.TimeLine.TimeLineItem
+                    newitem(itemnumber) = New Janus.Windows.TimeLine.TimeLineItem
 
-                    Dim start1, start2, start3, start4, start5 As Integer
+                    Dim frommachinepos, fordesktoppos, keywordpos, durationpos, minspos, hourspos As Integer
 
 
-                    start1 = InStr(eventtext, "from machine")
+                    frommachinepos = InStr(eventtext, "from machine")
 
-                    start5 = InStr(eventtext, "for desktop")
+                    fordesktoppos = InStr(eventtext, "for desktop")
                     ' Takes the text between "from machine " and " for desktop". For example, with
                     ' "from machine" at position 40 and "for desktop" at 58, it reads 4 characters
                     ' from 53. If "for desktop" is absent, the length goes negative and Mid
                     ' throws.
-                    Logintext = Mid(eventtext, start1 + 13, start5 - (start1 + 14))
+                    desktopname = Mid(eventtext, frommachinepos + 13, fordesktoppos - (frommachinepos + 14))
 
-                    start2 = InStr(eventtext, "disconnected")
+                    keywordpos = InStr(eventtext, "disconnected")
                     ' The query only returns disconnect or log-off messages, so the branch below
                     ' means log-off. The colours match Legend1 and legend2.
-                    If start2 > 0 Then newitem(firsttime).ItemBarFomatStyle.BackColor = Color.LightBlue
+                    If keywordpos > 0 Then newitem(itemnumber).ItemBarFomatStyle.BackColor = Color.LightBlue
 
 
-                    If start2 = 0 Then
-                        start2 = InStr(eventtext, "logged off")
-                        newitem(firsttime).ItemBarFomatStyle.BackColor = Color.Blue
+                    If keywordpos = 0 Then
+                        keywordpos = InStr(eventtext, "logged off")
+                        newitem(itemnumber).ItemBarFomatStyle.BackColor = Color.Blue
                     End If
 
-                    ' Skips "connected for " to the first digit. start4 and start5 are the spaces
-                    ' before "mins" and "hours", 0 where the message has no such part. For example,
-                    ' "connected for 2 hours 15 mins 3 secs" gives 135 minutes, "connected for
-                    ' 40 secs" gives 0.
-                    start3 = InStr(eventtext, "connected for") + 14
-                    start4 = InStr(start3, eventtext, " min")
+                    ' Skips "connected for " to the first digit. minspos and hourspos are the
+                    ' spaces before "mins" and "hours", 0 where the message has no such part. For
+                    ' example, "connected for 2 hours 15 mins 3 secs" gives 135 minutes,
+                    ' "connected for 40 secs" gives 0.
+                    durationpos = InStr(eventtext, "connected for") + 14
+                    minspos = InStr(durationpos, eventtext, " min")
 
-                    start5 = InStr(start3, eventtext, " hour")
+                    hourspos = InStr(durationpos, eventtext, " hour")
 
                     Dim minutes As Integer = 0
-                    If start4 > 0 Then minutes = Val(Mid(eventtext, InStrRev(eventtext, " ", start4 - 1) + 1))
-                    If start5 > 0 Then minutes = minutes + 60 * Val(Mid(eventtext, InStrRev(eventtext, " ", start5 - 1) + 1))
+                    If minspos > 0 Then minutes = Val(Mid(eventtext, InStrRev(eventtext, " ", minspos - 1) + 1))
+                    If hourspos > 0 Then minutes = minutes + 60 * Val(Mid(eventtext, InStrRev(eventtext, " ", hourspos - 1) + 1))
                     ' The event time becomes the session end, and the start is that time minus the
                     ' hours and minutes in the message. Seconds are not read.
-                    newitem(firsttime).EndTime = ItemStartDate
-                    newitem(firsttime).StartTime = ItemStartDate.AddMinutes(0 - minutes)
-                    newitem(firsttime).Text = Logintext
+                    newitem(itemnumber).EndTime = eventtime
+                    newitem(itemnumber).StartTime = eventtime.AddMinutes(0 - minutes)
+                    newitem(itemnumber).Text = desktopname
 
-                    TimeLine1.Items.Add(newitem(firsttime))
+                    TimeLine1.Items.Add(newitem(itemnumber))
 
                     If ShowUsers = True Then
                         ' Reads from character 5 up to two characters before the "disconnected" or
                         ' "logged off" keyword found above. This value becomes the row group on
                         ' the timeline.
-                        newitem(firsttime).SetValue("UserID", Mid(eventtext, 5, start2 - 6))
+                        newitem(itemnumber).SetValue("UserID", Mid(eventtext, 5, keywordpos - 6))
                     Else
-                        newitem(firsttime).SetValue("UserID", "Desktops")
+                        newitem(itemnumber).SetValue("UserID", "Desktops")
                     End If
 
-                    newitem(firsttime).ToolTipText = "[" & Logintext & "] " & newitem(firsttime).StartTime.ToShortTimeString & " - " & newitem(firsttime).EndTime.ToShortTimeString
+                    newitem(itemnumber).ToolTipText = "[" & desktopname & "] " & newitem(itemnumber).StartTime.ToShortTimeString & " - " & newitem(itemnumber).EndTime.ToShortTimeString
 
 
-                    firsttime = firsttime + 1
+                    itemnumber = itemnumber + 1
 
 
                 Next
@@ -209,7 +209,7 @@ Public Class Form1
 
                 Dim tfailures As Integer = 0
 
-                objQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & daten & "' and TimeWritten <= '" & daten2 & "' and (Message like '%has failed to authenticate%') ")
+                objQuery = New System.Management.ObjectQuery("select * FROM Win32_NTLogEvent where Logfile='Application' and SourceName='" & sourcename & "' and TimeWritten >= '" & fromdate & "' and TimeWritten <= '" & todate & "' and (Message like '%has failed to authenticate%') ")
 
                 objSearcher = New System.Management.ManagementObjectSearcher(objScope, objQuery)
 
@@ -218,28 +218,28 @@ Public Class Form1
                 Me.Update()
                 For Each obj In objSearcher.Get()
 
-                    Dim Systemname As String
-                    Dim ItemStartDate As Date
+                    Dim timewritten As String
+                    Dim eventtime As Date
                     Dim Logintext As String
 
 
-                    Systemname = Convert.ToString(obj("TimeWritten"))
+                    timewritten = Convert.ToString(obj("TimeWritten"))
 
                     Logintext = ""
                     Dim eventtext As String = obj("Message")
-                    ItemStartDate = New Date(Int(Mid(Systemname, 1, 4)), Int(Mid(Systemname, 5, 2)), Int(Mid(Systemname, 7, 2)), Int(Mid(Systemname, 9, 2)), Int(Mid(Systemname, 11, 2)), Int(Mid(Systemname, 13, 2)))
+                    eventtime = New Date(Int(Mid(timewritten, 1, 4)), Int(Mid(timewritten, 5, 2)), Int(Mid(timewritten, 7, 2)), Int(Mid(timewritten, 9, 2)), Int(Mid(timewritten, 11, 2)), Int(Mid(timewritten, 13, 2)))
 
-                    Dim equal_sign, equal_sign2 As Integer
+                    Dim nameend, namestart As Integer
 
-                    equal_sign = InStr(eventtext, "has failed")
+                    nameend = InStr(eventtext, "has failed")
                     ' ") User" is 6 characters, so the name starts right after it and runs up to
                     ' "has failed". Any space before "has failed" is kept in the name.
-                    equal_sign2 = InStr(eventtext, ") User") + 6
+                    namestart = InStr(eventtext, ") User") + 6
 
-                    Logintext = Mid(eventtext, equal_sign2, equal_sign - equal_sign2)
+                    Logintext = Mid(eventtext, namestart, nameend - namestart)
 
                     ' The grid was cleared at the start of this run.
-                    LoginFailures.DataGridView1.Rows.Add(ItemStartDate, Logintext)
+                    LoginFailures.DataGridView1.Rows.Add(eventtime, Logintext)
                     tfailures = tfailures + 1
                 Next
 
@@ -274,15 +274,15 @@ Public Class Form1
         StartDate.Value = Now.AddDays(-7)
         EndDate.Value = Now
 
-        Dim t_field1 As Janus.Windows.TimeLine.TimeLineField
+        Dim userfield As Janus.Windows.TimeLine.TimeLineField
 
-        t_field1 = New Janus.Windows.TimeLine.TimeLineField("UserID")
+        userfield = New Janus.Windows.TimeLine.TimeLineField("UserID")
 
 
-        TimeLine1.Fields.Add(t_field1)
+        TimeLine1.Fields.Add(userfield)
         Dim g As Janus.Windows.TimeLine.TimeLineGroup
 
-        g = New Janus.Windows.TimeLine.TimeLineGroup(t_field1)
+        g = New Janus.Windows.TimeLine.TimeLineGroup(userfield)
         TimeLine1.Groups.Add(g)
 
 
@@ -404,7 +404,7 @@ Public Class Form1
     End Sub
 
     Private Sub ExportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportToolStripMenuItem.Click
-        Dim srfil As IO.StreamWriter
+        Dim csvfile As IO.StreamWriter
         Dim saveFileDialog1 As New SaveFileDialog()
 
 
@@ -418,17 +418,17 @@ Public Class Form1
 
             Dim timeItem As Janus.Windows.TimeLine.TimeLineItem
 
-            srfil = IO.File.CreateText(saveFileDialog1.FileName)
-            srfil.WriteLine("UserName,DesktopName,StartDate,StartTime,EndDate,EndTime,DurationInMinutes")
+            csvfile = IO.File.CreateText(saveFileDialog1.FileName)
+            csvfile.WriteLine("UserName,DesktopName,StartDate,StartTime,EndDate,EndTime,DurationInMinutes")
             For i As Integer = 0 To TimeLine1.Items.Count - 1
                 timeItem = TimeLine1.Items(i)
                 ' Fields are written without quoting, so a comma inside a user or desktop name
                 ' adds a column. Dates and times use current-culture short formats.
-                srfil.WriteLine(timeItem.GetValue("UserID") + "," + timeItem.Text + "," + timeItem.StartTime.ToShortDateString + "," + timeItem.StartTime.ToShortTimeString + "," + timeItem.EndTime.ToShortDateString + "," + timeItem.EndTime.ToShortTimeString + "," + timeItem.Duration.TotalMinutes.ToString)
+                csvfile.WriteLine(timeItem.GetValue("UserID") + "," + timeItem.Text + "," + timeItem.StartTime.ToShortDateString + "," + timeItem.StartTime.ToShortTimeString + "," + timeItem.EndTime.ToShortDateString + "," + timeItem.EndTime.ToShortTimeString + "," + timeItem.Duration.TotalMinutes.ToString)
 
 
             Next
-            srfil.Close()
+            csvfile.Close()
         End If
     End Sub
 End Class
